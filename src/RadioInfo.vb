@@ -1,0 +1,3 @@
+Public Class RadioInfo
+
+End Class
