@@ -5,6 +5,7 @@ Public Class DhcpServerLauncher
 
   Dim info As New ProcessStartInfo
   Dim proc As New Process
+  Dim started As Boolean = False
 
   Dim dir As String = ""
   Dim exe As String = "dhcpsrv.exe"
@@ -55,17 +56,17 @@ Public Class DhcpServerLauncher
     End If
 
     Try
-      proc.Start()
+      started = proc.Start()
     Catch ex As Exception
-
+      MsgBox("The DHCP server could not be started: " & ex.Message)
     End Try
 
   End Sub
 
   '#####################################################################################################################
   Public Sub StopServer()
-    ' Needs a process started through proc first; HasExited has no process to check before that.
-    If proc.HasExited = False Then
+    ' Only a server that StartServer started has a process to check and kill.
+    If started AndAlso proc.HasExited = False Then
       proc.Kill()
     End If
   End Sub

@@ -66,14 +66,28 @@ Public Class LauncherTests
   End Sub
 
   <Fact>
-  Public Sub StartServerPassesOverAMissingServer()
+  Public Sub StartServerReportsAMissingServerAndStopPassesOver()
     Dim dir As String = NewDhcpDir()
     File.WriteAllText(Path.Combine(dir, "dhcpsrv_base.ini"), "ROOT=" & vbLf)
+    Dim shown As String = Nothing
+    Dim close As EventHandler =
+      Sub()
+        If Application.OpenForms.Count = 0 Then Return
+        shown = Application.OpenForms(0).Text
+        Application.OpenForms(0).Close()
+      End Sub
 
     Dim launcher As New DhcpServerLauncher
-    launcher.StartServer()
+    AddHandler Application.Idle, close
+    Try
+      launcher.StartServer()
+    Finally
+      RemoveHandler Application.Idle, close
+    End Try
+    launcher.StopServer()
 
     Assert.True(File.Exists(Path.Combine(dir, "dhcpsrv.ini")))
+    Assert.Equal("TUtilCyrelin58Mesh", shown)
   End Sub
 
 End Class
